@@ -52,7 +52,7 @@ namespace JalvaTec
                     msg.Append(Environment.NewLine);
                     msg.Append("           AMMYY : Ammyy Admin");
                     msg.Append(Environment.NewLine);
-                    msg.Append("           ANY : Any Desk");
+                    msg.Append("           ANYDESK : Any Desk");
                     msg.Append(Environment.NewLine);
 
                     MessageBox.Show(msg.ToString(), "Parametre Hatası", MessageBoxButtons.OK, MessageBoxIcon.Hand);
