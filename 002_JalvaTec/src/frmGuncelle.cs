@@ -6,7 +6,6 @@ namespace JalvaTec
 {
     public class frmGuncelle : System.Windows.Forms.Form
     {
-        private System.ComponentModel.IContainer components = null;
         private System.Windows.Forms.Label lblProgram;
         private System.Windows.Forms.ProgressBar progressBar;
         private System.Windows.Forms.Label lblMessage;
@@ -17,18 +16,6 @@ namespace JalvaTec
         {
             InitializeComponent();
             lblProgram.Text = Program.PROGRAM_TO_DOWNLOAD.program_name;
-        }
-
-        protected override void Dispose(bool disposing)
-        {
-            if (disposing)
-            {
-                if (components != null)
-                {
-                    components.Dispose();
-                }
-            }
-            base.Dispose(disposing);
         }
 
         #region Windows Form Designer generated code
