@@ -52,8 +52,8 @@ namespace JalvaTec
             Type t = typeof(T);
 
             #region
-            // For nullable targets, null or DBNull returns null, and supported nullables convert
-            // to their underlying type.
+            // For nullable targets, null or DBNull returns null, and other values convert to the
+            // underlying type.
             if (t.Name == "Nullable`1")
             {
                 
@@ -78,6 +78,10 @@ namespace JalvaTec
                 {
                     t = typeof(decimal);
                 }
+                else
+                {
+                    t = Nullable.GetUnderlyingType(t);
+                }
             }
             #endregion
             try
@@ -91,9 +95,7 @@ namespace JalvaTec
             }
             catch(Exception e)
             {
-                // A conversion failure of a null value to a non-nullable type throws
-                // NullReferenceException here instead.
-                throw new Exception(string.Format("{0} değeri {1} tipine dönüştürülemez. Hata:{2}", value.ToString(), typeof(T).ToString(), e.Message));
+                throw new Exception(string.Format("{0} değeri {1} tipine dönüştürülemez. Hata:{2}", value, typeof(T).ToString(), e.Message));
             }
 
         }

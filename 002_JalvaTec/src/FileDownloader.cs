@@ -91,18 +91,15 @@ namespace JalvaTec
         private static void Completed(object sender, AsyncCompletedEventArgs e)
         {
             if (lblMessage != null)
-                lblMessage.Text = "İndirme Tamamlandı!";
+                lblMessage.Text = e.Error == null ? "İndirme Tamamlandı!" : "İndirme Hatası: " + e.Error.Message;
         }
-        /// <summary>
-        /// Only progressBar is checked for null, so lblMessage must also be set whenever
-        /// progressBar is.
-        /// </summary>
         private static void ProgressChanged(object sender, DownloadProgressChangedEventArgs e)
         {
             if (progressBar != null)
             {
                 progressBar.Value = e.ProgressPercentage;
-                lblMessage.Text = "% " + e.ProgressPercentage.ToString() + " tamamlandı";
+                if (lblMessage != null)
+                    lblMessage.Text = "% " + e.ProgressPercentage.ToString() + " tamamlandı";
             }
         }
 
@@ -169,6 +166,7 @@ namespace JalvaTec
                 {
                     Application.DoEvents();
                     if (isStop) return false;
+                    if (MyLinks[x] == null) continue;
                     Uri newUri = new Uri(myUri, MyLinks[x]);
                     bool addt = false;
 
@@ -180,9 +178,7 @@ namespace JalvaTec
                     #region Bakılacak geçerli site
                     if (!justCurrentSite)
                     {
-                        // BinarySearch is only correct on a sorted list, and PreLinks is appended
-                        // in visit order, not sorted.
-                        if (newUri.Host != myUri.Host && PreLinks.BinarySearch(newUri.AbsoluteUri) < 0)
+                        if (newUri.Host != myUri.Host && !PreLinks.Contains(newUri.AbsoluteUri))
                             addt = true;
                     }
                     #endregion
@@ -194,7 +190,7 @@ namespace JalvaTec
                         bool add_row = true;
                         string Ftype = "p";
                         // A link whose last path segment contains a dot is treated as a file and
-                        // gets an empty type; all other links stay "p".
+                        // gets type "f"; all other links stay "p".
                         string[] dirs = MyLinks[x].Split('/');
                         if (dirs.Length > 0)
                         {
@@ -202,14 +198,14 @@ namespace JalvaTec
                             {
                                 if (dirs[dirs.Length - 1].Contains("."))
                                 {
-                                    Ftype = "";
+                                    Ftype = "f";
                                 }
 
                             }
 
                         }
-                        // Filters apply only on the last level; otherwise every qualifying link is
-                        // kept.
+                        // Filters apply to files and on the last level; otherwise every qualifying
+                        // link is kept.
                         if (Ftype == "f" || lastLevel)
                         {
                             for (int i = 0; i < elseStr.Length; i++)
@@ -301,7 +297,7 @@ namespace JalvaTec
                 {
                     int k;
                     // k advances only past non-page rows, since removing row k shifts the next row
-                    // into place; a row whose column 5 is null never advances k.
+                    // into place.
                     for (k = 0; k < eskicount; )
                     {
                         if (dg.Rows[k].Cells[5].Value != null)
@@ -326,6 +322,8 @@ namespace JalvaTec
                             else
                                 k++;
                         }
+                        else
+                            k++;
 
                     }
                     // Maxcnt limits how many remaining rows are kept after a level, and 0 means no

@@ -94,7 +94,7 @@ namespace JalvaTec
         private void Completed(object sender, AsyncCompletedEventArgs e)
         {
             if (lblMessage != null)
-                lblMessage.Text = "İndirme Tamamlandı!";
+                lblMessage.Text = e.Error == null ? "İndirme Tamamlandı!" : "İndirme Hatası: " + e.Error.Message;
         }
 
         /// <summary>
@@ -108,7 +108,8 @@ namespace JalvaTec
             if (progressBar != null)
             {
                 progressBar.Value = e.ProgressPercentage;
-                lblMessage.Text = "% " + e.ProgressPercentage.ToString() + " tamamlandı";
+                if (lblMessage != null)
+                    lblMessage.Text = "% " + e.ProgressPercentage.ToString() + " tamamlandı";
                 // The event fires from progress reaching 100, not from the completed callback, and
                 // only when progressBar is set.
                 if (e.ProgressPercentage == 100 && isFired == false)

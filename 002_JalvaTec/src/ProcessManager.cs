@@ -55,7 +55,8 @@ namespace JalvaTec
                     s.Append(Environment.NewLine);
                     s.Append("MainWindowTitle :" + pr.MainWindowTitle);
                     s.Append(Environment.NewLine);
-                    s.Append("FileDescription :" + pr.MainModule.FileVersionInfo.FileDescription);
+                    try { s.Append("FileDescription :" + pr.MainModule.FileVersionInfo.FileDescription); }
+                    catch { }
                     s.Append(Environment.NewLine);
                     s.Append("--------------");
                     s.Append(Environment.NewLine);
@@ -284,7 +285,8 @@ namespace JalvaTec
             foreach (UserProcess up in myProcessList)
             {
                 if (up.ProcessName == name)
-                    KillProcessByName(up.ProcessName);
+                    try { Process.GetProcessById(int.Parse(up.ProcessId)).Kill(); }
+                    catch { }
 
             }
         }

@@ -112,7 +112,7 @@ namespace JalvaTec
         private void Painter(object sender, PaintEventArgs e)
         {
             // Draw menu borders
-            Rectangle rc = e.ClipRectangle;
+            Rectangle rc = this.ClientRectangle;
 
             rc.Inflate(-1, -1);
             
@@ -129,7 +129,8 @@ namespace JalvaTec
                 rc.Width -= 15;
                 rc.Height /= 2;
                 rc.Y += rc.Height / 2;
-                e.Graphics.DrawString(_dialogCaption, new Font("Arial", 9, FontStyle.Bold), Brushes.White, (RectangleF)rc, fmt);
+                using (Font font = new Font("Arial", 9, FontStyle.Bold))
+                    e.Graphics.DrawString(_dialogCaption, font, Brushes.White, (RectangleF)rc, fmt);
             }
             finally
             {

@@ -13,6 +13,7 @@ namespace JalvaTec.Tests
             Assert.Equal(3, ConvertHelper.ConvertTo<int>(DBNull.Value, "3"));
             Assert.Null(ConvertHelper.ConvertTo<int?>(DBNull.Value));
             Assert.Equal(5L, ConvertHelper.ConvertTo<long?>("5"));
+            Assert.Equal(1.5, ConvertHelper.ConvertTo<double?>("1,5"));
         }
 
         [Fact]

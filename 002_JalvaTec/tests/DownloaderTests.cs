@@ -2,6 +2,7 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Net;
+using System.Threading.Tasks;
 using System.Windows.Forms;
 using Selnonor.Lanravex.Security;
 using Xunit;
@@ -71,13 +72,13 @@ namespace JalvaTec.Tests
 
             FileDownloaderWithEvent downloader = new FileDownloaderWithEvent();
             downloader.progressBar = new ProgressBar();
-            downloader.lblMessage = new Label();
             downloader.TargetFile = Path.Combine(server.Root, "event.bin");
             List<string> completed = new List<string>();
             downloader.ProcessBarCompleted += (sender, e) => completed.Add(e.TargetFile);
             Assert.True(downloader.DownloadWebFile(site + "/prg/dosya.bin", downloader.TargetFile));
-            UpdateServer.Wait(() => downloader.lblMessage.Text == "İndirme Tamamlandı!");
+            UpdateServer.Wait(() => completed.Count == 1);
             Assert.Equal(new[] { downloader.TargetFile }, completed);
+            Assert.Equal(100, downloader.progressBar.Value);
             Assert.Equal(data, File.ReadAllBytes(downloader.TargetFile));
         }
 
@@ -105,9 +106,17 @@ namespace JalvaTec.Tests
                 Crawl(site + "/m", new string[0], new string[0], 3, true, 1));
             Assert.Equal(new[] { site + "/m/f.zip" },
                 Crawl(site + "/m", new string[0], new string[0], 3, true, 0));
+
+            server.Put("d", "<a href=\"http://z.example/\">z</a><a href=\"http://a.example/\">a</a><a href=\"http://b.example/\">b</a><a href=\"http://c.example/\">c</a><a href=\"http://z.example/\">z</a>");
+            Assert.Equal(new[] { "http://z.example/", "http://a.example/", "http://b.example/", "http://c.example/" },
+                Crawl(site + "/d", new string[0], new string[0], 1, false, 0));
+
+            Task<string[]> seeded = Task.Run(() => Crawl(site + "/p", new string[0], new string[0], 1, true, 0, null, site + "/pb1"));
+            Assert.True(seeded.Wait(30000), "timed out");
+            Assert.Equal(new[] { null, site + "/pb1/g.zip" }, seeded.Result);
         }
 
-        private static string[] Crawl(string url, string[] elseStr, string[] withStr, int level, bool justCurrentSite, long maxcnt)
+        private static string[] Crawl(string url, string[] elseStr, string[] withStr, int level, bool justCurrentSite, long maxcnt, params string[] seed)
         {
             DataGridView dg = new DataGridView();
             dg.Columns.Add("Sira", "Sıra");
@@ -117,6 +126,8 @@ namespace JalvaTec.Tests
             dg.Columns.Add("Seviye", "Seviye");
             dg.Columns.Add("Tip", "Tip");
             dg.AllowUserToAddRows = false;
+            foreach (string link in seed)
+                dg.Rows.Add(null, link, null, null, null, link == null ? null : "p");
             FileDownloader.GetLinks(dg, url, "", elseStr, withStr, level, justCurrentSite, maxcnt);
             return dg.Rows.Cast<DataGridViewRow>().Select(r => (string)r.Cells["Link"].Value).ToArray();
         }
