@@ -74,7 +74,7 @@ public class EmbeddedAssembly
             }
         }
 
-        /// Dosya Temp klasörüne daha önce aynı içerikle yazıldıysa tekrar yazılmaz.
+        // Dosya Temp klasörüne daha önce aynı içerikle yazıldıysa tekrar yazılmaz.
         if (!isExists)
         {
             File.WriteAllBytes(sTempFilePath, ba);
@@ -98,7 +98,7 @@ public class EmbeddedAssembly
         if (dic == null || dic.Count == 0)
             return null;
 
-        /// Bu metodun Yüklendiği uygulamadan talep edilen bir DLL var mı diye Loop-Back yapmamak için onu kontrol ediyoruz
+        // Bu metodun Yüklendiği uygulamadan talep edilen bir DLL var mı diye Loop-Back yapmamak için onu kontrol ediyoruz
         if (dic.ContainsKey(assemblyFullName))
             return dic[assemblyFullName];
 

@@ -1,30 +1,30 @@
 namespace JalvaTec
 {
     // Özel amaçlı programlarımızın listesi.
+    /// <summary>
+    /// The order fixes the numeric values of the members, so new entries belong at the end.
+    /// </summary>
     public enum ProgramType
     {
-        /// <summary>
-        /// The order fixes the numeric values of the members, so new entries belong at the end.
-        /// </summary>
         LANRAVEX,   // AÖL 
         LANRAVEX_UPDATE,   // AÖL Demo sürümü güncelleme programı
         LANRAVEX_OGRT,   // AÖL Demo sürümü güncelleme programı
         DDP,   // SELNONOR Destek ve Denetim Programı
         SENASYS,  // SELNONOR Veri sistemi
-        HAVUZ,   // SELNONOR HAVUZ Sýný, Soru Yönetim Sistemi
+        HAVUZ,   // SELNONOR HAVUZ Sını, Soru Yönetim Sistemi
         SMS,   // SELNONOR SMS
-        ALPMX,  // Selnonor Online Aðý Hýzlandýrmak Ýçin Kullana Bilirsiniz.
-        AMMYY,   // Uzaktan baðlanma
-        ANYDESK     // Uzaktan baðlanma
+        ALPMX,  // Selnonor Online Ağı Hızlandırmak İçin Kullana Bilirsiniz.
+        AMMYY,   // Uzaktan bağlanma
+        ANYDESK     // Uzaktan bağlanma
     }
 
 
-    // Lisans yüklemeden dönen sonuç deðerleri
+    // Lisans yüklemeden dönen sonuç değerleri
+    /// <summary>
+    /// The values are explicit so stored or transmitted codes keep their meaning.
+    /// </summary>
     public enum ProcessResult
     {
-        /// <summary>
-        /// The values are explicit so stored or transmitted codes keep their meaning.
-        /// </summary>
         Demo = 0,
         Prodoct = 1,
         KurumKodYok = 2,
