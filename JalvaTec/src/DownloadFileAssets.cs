@@ -6,7 +6,7 @@ namespace JalvaTec
     {
         public static DownloadFile GetDownloadFileInfo(ProgramType pt)
         {
-            DownloadFile tdf = new DownloadFile();
+            DownloadFile tdf;
 
             switch (pt)
             {

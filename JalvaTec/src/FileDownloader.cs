@@ -6,7 +6,6 @@ namespace JalvaTec
     using System.Net;
     using System.ComponentModel;
     using System.Windows.Forms;
-    using System.Web;
     using System.Text.RegularExpressions;
 
     /// <summary>
@@ -24,7 +23,7 @@ namespace JalvaTec
         /// </summary>
         public static bool       isStop = false;
 
-        #region ProxySN
+        #region Proxy
         /// <summary>
         /// When true, ProxyPort must parse as an integer or the download call fails inside its try
         /// block.
@@ -77,7 +76,6 @@ namespace JalvaTec
                 client.DownloadFileAsync(new Uri(url), tarPath);
 
                 client.Dispose();
-                client = null;
 
                 return true;
             }
@@ -168,23 +166,23 @@ namespace JalvaTec
                     if (isStop) return false;
                     if (MyLinks[x] == null) continue;
                     Uri newUri = new Uri(myUri, MyLinks[x]);
-                    bool addt = false;
+                    bool add_link = false;
 
                     // A same-host link is taken only when its absolute form is longer than the
                     // page URL.
                     if (newUri.AbsoluteUri.Length > url.Length && newUri.Host == myUri.Host)
-                        addt = true;
+                        add_link = true;
 
                     #region Bakılacak geçerli site
                     if (!justCurrentSite)
                     {
                         if (newUri.Host != myUri.Host && !PreLinks.Contains(newUri.AbsoluteUri))
-                            addt = true;
+                            add_link = true;
                     }
                     #endregion
 
 
-                    if (addt)
+                    if (add_link)
                     {
                         PreLinks.Add(newUri.AbsoluteUri);
                         bool add_row = true;
@@ -279,19 +277,19 @@ namespace JalvaTec
             Application.DoEvents();
             // Maxcnt only sets the starting capacity here, 1000 when zero; the list still grows
             // past it.
-            ArrayList preLinks = new ArrayList(int.Parse((Maxcnt == 0 ? 1000 : Maxcnt).ToString()) + 1);
-            bool add_row = true;
+            ArrayList preLinks = new ArrayList((int)(Maxcnt == 0 ? 1000 : Maxcnt) + 1);
+            bool add_pages = true;
             for (int i = 0; i < level; i++)
             {
                 if (isStop) return; 
-                add_row = false;
+                add_pages = false;
                 int eskicount = dg.Rows.Count;
                 // The first level starts from url only when the grid is empty; otherwise the
                 // existing rows are expanded.
                 if (i == 0 && dg.Rows.Count == 0)
                 {
                     Application.DoEvents();
-                    add_row = AddLinks(dg, url, i + 1, GetFileSource(url), elseStr, withStr, i == level - 1 ? true : false, preLinks, justCurrentSite);
+                    add_pages = AddLinks(dg, url, i + 1, GetFileSource(url), elseStr, withStr, i == level - 1, preLinks, justCurrentSite);
                 }
                 else
                 {
@@ -305,7 +303,7 @@ namespace JalvaTec
                             if (dg.Rows[k].Cells[5].Value.ToString() == "p")
                             {
 
-                                add_row = true;
+                                add_pages = true;
                                 Application.DoEvents();
                                 AddLinks(dg,
                                     dg.Rows[k].Cells[1].Value.ToString(),
@@ -313,7 +311,7 @@ namespace JalvaTec
                                     GetFileSource(dg.Rows[k].Cells[1].Value.ToString()),
                                     elseStr,
                                     withStr,
-                                    i == level - 1 ? true : false,
+                                    i == level - 1,
                                     preLinks,
                                     justCurrentSite);
                                 dg.Rows.RemoveAt(k);
@@ -330,13 +328,13 @@ namespace JalvaTec
                     // limit.
                     if (Maxcnt > 0 && k >= Maxcnt)
                     {
-                        add_row = false;
+                        add_pages = false;
                         break;
                     }
                 }
 
                 // Stops when a level produced no further pages to visit.
-                if (!add_row) break;
+                if (!add_pages) break;
             }
         }
     }

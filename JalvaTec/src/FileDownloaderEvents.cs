@@ -21,7 +21,7 @@ namespace JalvaTec
         public string TempFile = null;
         public bool isStop = false;
 
-        #region ProxySN
+        #region Proxy
         public bool UsingFromProxy;
         public string ProxyServer;
         public string ProxyPort;
@@ -37,7 +37,7 @@ namespace JalvaTec
             {
                 if (isStop) return "";
                 WebClient wc = new WebClient();
-                if (this.UsingFromProxy == true)
+                if (this.UsingFromProxy)
                     wc.Proxy = new WebProxy(this.ProxyServer, int.Parse(this.ProxyPort));
 
                 return wc.DownloadString(new Uri(url));
@@ -56,7 +56,7 @@ namespace JalvaTec
             try
             {
                 WebClient client = new WebClient();
-                if (this.UsingFromProxy == true)
+                if (this.UsingFromProxy)
                     client.Proxy = new WebProxy(this.ProxyServer, int.Parse(this.ProxyPort));
 
                 client.DownloadFileCompleted += new AsyncCompletedEventHandler(Completed);
@@ -66,7 +66,6 @@ namespace JalvaTec
 
 
                 client.Dispose();
-                client = null;
 
                 return true;
             }

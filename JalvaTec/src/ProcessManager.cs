@@ -51,7 +51,7 @@ namespace JalvaTec
             {
                 try
                 {
-                    s.Append("ProcessName :" + pr.ProcessName.ToString());
+                    s.Append("ProcessName :" + pr.ProcessName);
                     s.Append(Environment.NewLine);
                     s.Append("MainWindowTitle :" + pr.MainWindowTitle);
                     s.Append(Environment.NewLine);
@@ -64,8 +64,8 @@ namespace JalvaTec
                     if (pr.MainWindowTitle.Length > 0)
                     {
                         uax = new UserApplication();
-                        uax.WindowTitle = pr.MainWindowTitle.ToString();
-                        uax.ProcessName = pr.ProcessName.ToString();
+                        uax.WindowTitle = pr.MainWindowTitle;
+                        uax.ProcessName = pr.ProcessName;
                         ua.Add(uax);
                     }
 
@@ -92,8 +92,8 @@ namespace JalvaTec
                 {
                     foreach (ProcessModule module in pr.Modules)
                     {
-                        sb.Append("Image Name:\t" + module.ModuleName.ToString() + Environment.NewLine);
-                        sb.Append("File Path:\t\t" + module.FileName.ToString() + Environment.NewLine);
+                        sb.Append("Image Name:\t" + module.ModuleName + Environment.NewLine);
+                        sb.Append("File Path:\t\t" + module.FileName + Environment.NewLine);
                         sb.Append("Memory Size:\t" + module.ModuleMemorySize.ToString() + Environment.NewLine);
                         sb.Append("Version:\t\t" + module.FileVersionInfo.FileVersion.ToString() + Environment.NewLine);
                         sb.Append(Environment.NewLine);
@@ -168,7 +168,7 @@ namespace JalvaTec
             {
                 try
                 {
-                    if (pr.ProcessName.ToString().ToLower() == AppName.ToLower())
+                    if (pr.ProcessName.ToLower() == AppName.ToLower())
                     {
                         bRet = true;
                     }
@@ -191,7 +191,7 @@ namespace JalvaTec
             {
                 try
                 {
-                    if (pr.ProcessName.ToString().ToLower() == AppName.ToLower())
+                    if (pr.ProcessName.ToLower() == AppName.ToLower())
                     {
                         return pr;
                     }
@@ -236,9 +236,7 @@ namespace JalvaTec
             Process[] prs = Process.GetProcesses(".");
             foreach (Process pr in prs)
             {
-                int rProcessId = pr.Id;
-
-                if (rProcessId.ToString().ToLower() == processId)
+                if (pr.Id.ToString() == processId)
                 {
                     bRet = true;
                     break;
@@ -255,7 +253,7 @@ namespace JalvaTec
         /// <returns></returns>
         public static bool KillProcessByName(string name)
         {
-            Process rp = ProcessManager.GetApplicationByName(name);
+            Process rp = GetApplicationByName(name);
             if (rp == null)
                 rp = GetApplicationByFileDescription(name);
 
@@ -274,7 +272,7 @@ namespace JalvaTec
 
 
         /// <summary>
-        /// KillProcessByName
+        /// KillAllProcessByName
         /// Verilen program çalışır durumda ise, öldürür.
         /// </summary>
         /// <param name="name">Öldürülmek istenen programın tam adı. Örn: notepad</param>
@@ -311,7 +309,7 @@ namespace JalvaTec
         {
             try
             {
-                Process NewProcess = System.Diagnostics.Process.Start(fileName, prms);
+                Process.Start(fileName, prms);
             }
             catch
             {

@@ -130,7 +130,7 @@ namespace JalvaTec
                 rc.Height /= 2;
                 rc.Y += rc.Height / 2;
                 using (Font font = new Font("Arial", 9, FontStyle.Bold))
-                    e.Graphics.DrawString(_dialogCaption, font, Brushes.White, (RectangleF)rc, fmt);
+                    e.Graphics.DrawString(_dialogCaption, font, Brushes.White, rc, fmt);
             }
             finally
             {
