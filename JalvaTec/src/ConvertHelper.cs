@@ -105,18 +105,18 @@ namespace JalvaTec
         /// Yuvarlama
         /// </summary>
         /// <example>Round(a, 2)</example>
-        public static decimal? Round(decimal? number, int tithe)
+        public static decimal? Round(decimal? number, int decimals)
         {
             if (!number.HasValue) return null;
             // Midpoints round away from zero: 2.345 at 2 digits gives 2.35.
-            return Math.Round(number.Value, tithe, MidpointRounding.AwayFromZero);
+            return Math.Round(number.Value, decimals, MidpointRounding.AwayFromZero);
         }
 
         /// <summary>
         /// Küsüratından kırpma
         /// </summary>
-        /// <example>Turncate(a, 2)</example>
-        public static decimal? Truncate(decimal? number, int tithe)
+        /// <example>Truncate(a, 2)</example>
+        public static decimal? Truncate(decimal? number, int decimals)
         {
             if (!number.HasValue) return null;
             // ToString uses the current culture, so both ',' and '.' are searched as the decimal
@@ -128,8 +128,8 @@ namespace JalvaTec
             if (index == -1)
                 return number;
 
-            // Keeps tithe digits after the separator: "12,3456" with 2 gives "12,34".
-            int takeLength = index + tithe + 1;
+            // Keeps that many digits after the separator: "12,3456" with 2 gives "12,34".
+            int takeLength = index + decimals + 1;
             if (strNumber.Length < takeLength)
                 takeLength = strNumber.Length;
 
