@@ -3,20 +3,20 @@ Public Class SecurityHelper
     Public Shared Function funEncode(ByVal Sifre) As String
         Dim Inc As Integer
         Dim Key As String
-        Dim X As String
+        Dim Yarim As String
         Dim Uzunluk As Integer
-        Dim Hata As String
+        Dim Kalan As String
 
         funEncode = ""
 
         Uzunluk = Len(Sifre)
-        X = Val(Uzunluk / 2)
-        Hata = Uzunluk Mod 2
+        Yarim = Val(Uzunluk / 2)
+        Kalan = Uzunluk Mod 2
 
-        If Asc(X) < 100 Then
-            Key = "0" + CStr(Asc(X))
+        If Asc(Yarim) < 100 Then
+            Key = "0" + CStr(Asc(Yarim))
         Else
-            Key = CStr(Asc(X))
+            Key = CStr(Asc(Yarim))
         End If
 
         For Inc = 1 To Uzunluk
@@ -27,10 +27,10 @@ Public Class SecurityHelper
             End If
         Next Inc
 
-        If Asc(Hata) < 100 Then
-            Key = Key + "0" + CStr(Asc(Hata))
+        If Asc(Kalan) < 100 Then
+            Key = Key + "0" + CStr(Asc(Kalan))
         Else
-            Key = Key + CStr(Asc(Hata))
+            Key = Key + CStr(Asc(Kalan))
         End If
 
         funEncode = Key
@@ -42,12 +42,12 @@ Public Class SecurityHelper
         On Error GoTo Hata
 
         funDecode = ""
-        Dim X As String
-        X = Chr(CInt(Left(Sifre, 3)))
-        Dim Hata As String
-        Hata = Chr(CInt(Right(Sifre, 3)))
+        Dim Yarim As String
+        Yarim = Chr(CInt(Left(Sifre, 3)))
+        Dim Kalan As String
+        Kalan = Chr(CInt(Right(Sifre, 3)))
         Dim Uzunluk As Integer
-        Uzunluk = CDbl(X) * 2 + CDbl(Hata)
+        Uzunluk = CDbl(Yarim) * 2 + CDbl(Kalan)
         For Inc = 4 To Uzunluk * 3 + 3 Step 3
             funDecode = funDecode & Chr(Val(Mid(Sifre, Inc, 3)) - (Inc - 1) / 3)
         Next
@@ -64,7 +64,7 @@ Hata:
         funHash = ""
         For i = 1 To Len(DataIn)
             DataAsc = Asc(Mid$(DataIn, i, 1))
-            KeyAsc = Asc(Mid$(CodeKey, CLng(i Mod Len(CodeKey)) + 1, 1))
+            KeyAsc = Asc(Mid$(CodeKey, i Mod Len(CodeKey) + 1, 1))
             funHash = funHash & Chr(DataAsc Xor KeyAsc)
         Next i
 
